@@ -161,6 +161,16 @@ Public Class FormAdvancedMenuConfiguration
         txtLink.Text = IO.Path.GetFileName(currentElement.GetLink())
     End Sub
 
+    ''' <summary>
+    ''' Edits the selected item's link in the host's link editor, then shows the new link.
+    ''' </summary>
+    Private Sub editBtn_Click(sender As Object, e As EventArgs)
+        If currentElement Is Nothing Then Exit Sub
+        If LMWebCreatorKernelRes10.UC.LinkEditorDialog.Edit(currentElement.Branch) = DialogResult.OK Then
+            InitializeEditingPane()
+        End If
+    End Sub
+
     Private Sub txtTitle_TextChanged(sender As Object, e As EventArgs) Handles txtTitle.TextChanged
         If currentElement IsNot Nothing Then
             currentElement.Name = txtTitle.Text

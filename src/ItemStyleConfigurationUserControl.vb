@@ -153,6 +153,16 @@ Public Class ItemStyleConfigurationUserControl
 
     End Sub
 
+    Private Sub InitColors()
+
+        Me.ColorCombo.Couleur = GetValue("Color")
+        Me.GradientColorCombo.Couleur = GetValue("GradientColor")
+        Me.HoverColorCombo.Couleur = GetValue("HoverColor")
+        Me.HoverGradientColorCombo.Couleur = GetValue("HoverGradientColor")
+        Me.BorderColorCombo.Couleur = GetValue("BorderColor")
+
+    End Sub
+
     Private Sub EnsureRoundedCornersValues()
 
         ' Assigning a value outside the control's Minimum or Maximum throws
@@ -394,6 +404,45 @@ Public Class ItemStyleConfigurationUserControl
         ' strings.
         SetValue("ShowCaret", Me.ShowCaretCheckBox.Checked)
         RegenerateObject()
+
+    End Sub
+
+    Private Sub FontBtn_Click(sender As Object, e As System.EventArgs)
+
+        EditFont("TextFont")
+
+    End Sub
+
+    Private Sub HoverFontButton_Click(sender As Object, e As System.EventArgs)
+
+        EditFont("HoverTextFont")
+
+    End Sub
+
+    ''' <summary>
+    ''' Opens a font dialog, with colour, on the level's font and stores the chosen face, size,
+    ''' weight and colour. The height is kept in pixels, negative as the host keeps it.
+    ''' </summary>
+    Private Sub EditFont(ByVal name As String)
+
+        Dim logFont As LMHypKernelWrp10.CLogFont = GetValue(name)
+        Dim style As FontStyle = If(logFont.lfWeight >= 700, FontStyle.Bold, FontStyle.Regular)
+
+        Using dialog As New FontDialog()
+            dialog.ShowColor = True
+            dialog.Font = New Font(logFont.lfFaceName, Math.Max(1, Math.Abs(logFont.lfHeight)), style, GraphicsUnit.Pixel)
+            dialog.Color = logFont.col
+            If dialog.ShowDialog() <> DialogResult.OK Then Exit Sub
+
+            Dim height As Integer = -CInt(Math.Round(dialog.Font.SizeInPoints * 96 / 72))
+            Dim newFont As New LMHypKernelWrp10.CLogFont(dialog.Font.Name, height, If(dialog.Font.Bold, 700, 400))
+            newFont.lfItalic = dialog.Font.Italic
+            newFont.col = dialog.Color
+
+            PushUndo()
+            SetValue(name, newFont)
+            RegenerateObject()
+        End Using
 
     End Sub
 

@@ -59,6 +59,106 @@ Public Class MenuCSSBuilder
 		
 	End Sub
 	
+	''' <summary>
+	''' The menu's CSS. Every list of the menu carries the class @ObjectName@: lists have no bullets,
+	''' margins or padding, the top level is laid out by Type, and lists below it are hidden and
+	''' absolutely placed for the page's script to open. Then come each level's font, text position,
+	''' background, border, corners, spacing and caret.
+	''' </summary>
+	Public Function BuildCssTemplate(obj As OBJSimpleMenu) As String
+		Dim menuConfiguration As MenuConfiguration = obj.MenuConfiguration
+		If IsNothing(menuConfiguration) Then Return ""
+
+		Dim outputString As String = ".@ObjectName@{list-style: none; margin: 0px; padding: 0px;}"
+		outputString &= ".@ObjectName@ li{list-style: none; margin: 0px; padding: 0px; box-sizing: border-box; position: relative; overflow: hidden; white-space: nowrap; cursor: pointer;}"
+		outputString &= ".@ObjectName@ li a{display: flex; box-sizing: border-box; width: 100%; height: 100%; padding: 0px 6px; color: inherit; text-decoration: none;}"
+		If menuConfiguration.Type = "vertical" Then
+			outputString &= ".@ObjectName@ li.level0{display: block; clear: both;}"
+		Else
+			outputString &= ".@ObjectName@ li.level0{float: left;}"
+		End If
+		outputString &= ".@ObjectName@:not(.level0){display: none; position: absolute; z-index: 1000;}"
+		' The caret stands in for the icon font when the page has none.
+		outputString &= ".@ObjectName@ i.fa{font-style: normal; margin-left: 6px;}.@ObjectName@ i.fa-caret-down:before{content: '▾';}.@ObjectName@ i.fa-caret-right:before{content: '▸';}"
+
+		' Top-level items sit side by side in a horizontal menu; every other list is a column.
+		Dim primarySide As String = If(menuConfiguration.Type = "vertical", "bottom", "right")
+		outputString &= GetLevelCSSString(menuConfiguration, "li.level0", "Primary", primarySide)
+		outputString &= GetLevelCSSString(menuConfiguration, "li:not(.level0)", "Secondary", "bottom")
+		outputString &= GetBorderWidthCSSString(menuConfiguration)
+		outputString &= GetBorderRadiusStyleCSSString(menuConfiguration)
+
+		Return outputString
+	End Function
+
+	''' <summary>
+	''' Sizes the menu from Width and Height so that the top-level items fill it, Spacing apart.
+	''' Sub-menu items take the size of a top-level item.
+	''' </summary>
+	Public Function GetSizeCssString(obj As OBJSimpleMenu) As String
+		Dim menuConfiguration As MenuConfiguration = obj.MenuConfiguration
+		If IsNothing(menuConfiguration) Then Return ""
+
+		Dim count As Integer = Math.Max(1, menuConfiguration.Elements.Count)
+		Dim spacing As Integer = Convert.ToInt32(menuConfiguration.PrimarySpacing)
+		Dim itemWidth As Integer = menuConfiguration.Width
+		Dim itemHeight As Integer = menuConfiguration.Height
+		If menuConfiguration.Type = "vertical" Then
+			itemHeight = (menuConfiguration.Height - spacing * (count - 1)) \ count
+		Else
+			itemWidth = (menuConfiguration.Width - spacing * (count - 1)) \ count
+		End If
+
+		Return ".@ObjectName@.level0{width: " & menuConfiguration.Width & "px; height: " & menuConfiguration.Height & "px;}" &
+			".@ObjectName@ li{width: " & itemWidth & "px; height: " & itemHeight & "px;}"
+	End Function
+
+	''' <summary>
+	''' One level's rules, read from the configuration keys that start with prefix ("Primary" or
+	''' "Secondary"). Items are Spacing apart on the given side, the last one excepted.
+	''' </summary>
+	Protected Function GetLevelCSSString(menuConfiguration As MenuConfiguration, selector As String, prefix As String, spacingSide As String) As String
+		Dim rule As String = ".@ObjectName@ " & selector
+
+		Dim outputString As String = rule & "{" & GetFontCSSString(menuConfiguration(prefix & "TextFont")) &
+			"border-style: solid; border-color: " & colorHelper.GetColor(menuConfiguration(prefix & "BorderColor"), 1, True) & ";" &
+			colorHelper.GetBackgroundColor(menuConfiguration(prefix & "Color"), menuConfiguration(prefix & "GradientColor"), 1, menuConfiguration(prefix & "GradientType")) &
+			"margin-" & spacingSide & ": " & menuConfiguration(prefix & "Spacing") & "px;}"
+		outputString &= rule & ":last-child{margin-" & spacingSide & ": 0px;}"
+		outputString &= rule & ":hover{" & GetFontCSSString(menuConfiguration(prefix & "HoverTextFont")) &
+			colorHelper.GetBackgroundColor(menuConfiguration(prefix & "HoverColor"), menuConfiguration(prefix & "HoverGradientColor"), 1, menuConfiguration(prefix & "HoverGradientType")) & "}"
+		outputString &= rule & " a{" & GetTextPositionCSSString(menuConfiguration(prefix & "TextPosition")) & "}"
+		If Not CBool(menuConfiguration(prefix & "ShowCaret")) Then
+			outputString &= rule & " i.fa{display: none;}"
+		End If
+
+		Return outputString
+	End Function
+
+	''' <summary>
+	''' The font's family, size in pixels (the height, without its sign), weight, style and colour.
+	''' </summary>
+	Protected Function GetFontCSSString(font As LMHypKernelWrp10.CLogFont) As String
+		If IsNothing(font) Then Return ""
+		Return "font-family: '" & font.lfFaceName & "'; font-size: " & Math.Abs(font.lfHeight) & "px; font-weight: " & font.lfWeight &
+			"; font-style: " & If(font.lfItalic, "italic", "normal") & "; color: rgba(" & font.col.R & ", " & font.col.G & ", " & font.col.B & ", " &
+			(font.col.A / 255).ToString("0.###", Globalization.CultureInfo.InvariantCulture) & ");"
+	End Function
+
+	''' <summary>
+	''' A TextPosition as text-align and as the flex alignment of the item's link, for example
+	''' POS_TOP_RIGHT gives the text at the top right.
+	''' </summary>
+	Protected Function GetTextPositionCSSString(position As TextPosition) As String
+		Dim positionName As String = System.Enum.GetName(GetType(TextPosition), position)
+		Dim horizontal As String = "center", vertical As String = "center", textAlign As String = "center"
+		If positionName.EndsWith("LEFT") Then horizontal = "flex-start" : textAlign = "left"
+		If positionName.EndsWith("RIGHT") Then horizontal = "flex-end" : textAlign = "right"
+		If positionName.Contains("TOP") Then vertical = "flex-start"
+		If positionName.Contains("BOTTOM") Then vertical = "flex-end"
+		Return "text-align: " & textAlign & "; justify-content: " & horizontal & "; align-items: " & vertical & ";"
+	End Function
+	
 #Region "Styles"	
 	''' <summary>
 	''' Returns border-width rules for top-level items followed by submenu items. Returns an empty

@@ -20,6 +20,9 @@ Public Module MenuConfigurationFactory
         result.Elements(0).Children.Add(New Model.MenuElement("Element 1-2", GetDefaultBranch(kernel)))
         result.Elements(1).Children.Add(New Model.MenuElement("Element 2-1 ", GetDefaultBranch(kernel)))
         result.Elements(1).Children.Add(New Model.MenuElement("Element 2-2", GetDefaultBranch(kernel)))
+        ' A new or reset menu gets text that reads on its palette background.
+        Dim cssBuilder As New MenuCSSBuilder(kernel)
+        cssBuilder.EnsureFontColorIsCompatibleWithBackground(result)
 
         Return result
     End Function

@@ -286,7 +286,7 @@ Partial Public Class MenuInstanceManager
         ' would throw.
         Dim removedInstance As List(Of String) = (From keyValue In cacheInstances Where Not keyValue.Value.Any Select keyValue.Key).ToList()
 
-        For Each instance In removedInstance
+        For Each instance As String In removedInstance
             Me.cacheInstances.Remove(instance)
             If releaseConfiguration Then Me.menuConfigurationManager.ReleaseConfiguration(instance)
         Next

@@ -61,6 +61,40 @@ Public Class OBJSimpleMenu
     End Sub
 
 
+    ''' <summary>
+    ''' The start the host calls when it creates a menu object with its kernel and wrapper.
+    ''' </summary>
+    Public Overrides Sub InitObject(kernel As CLMKernel, objwrp As CLMObject)
+        MyBase.InitObject(kernel, objwrp)
+        InstanceManager = MenuInstanceManager.Instance(kernel)
+        m_netcomclass = New SimpleMenuPropertyClass(m_objectwrp, Me)
+        InitializeContent()
+    End Sub
+
+    ''' <summary>
+    ''' Tells the instance manager of a change and regenerates the preview.
+    ''' </summary>
+    Public Sub HasChanged(Optional updateAllInstances As Boolean = False)
+        InstanceManager.ChangedElement(Me, updateAllInstances)
+        ReGenerate()
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the menu with the page: its instance name goes into the page file and the instance
+    ''' into Menu/.
+    ''' </summary>
+    Public Overrides Sub SaveObjectData(fio As KernFileIO.KernFileIO)
+        fio.WriteString(MenuInstance.Name & vbCrLf)
+        InstanceManager.SavedElement(Me)
+    End Sub
+
+    ''' <summary>
+    ''' Reads the instance name back; the first ReGenerate then loads that menu.
+    ''' </summary>
+    Public Overrides Sub LoadObjectData(fio As KernFileIO.KernFileIO)
+        MenuInstance = New Model.MenuInstance(fio.ReadString())
+    End Sub
+
     Function GetMenuType() As String
         Return MenuConfiguration.Type
     End Function

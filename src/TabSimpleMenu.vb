@@ -40,6 +40,11 @@ Partial Public Class TabSimpleMenu
 
     End Sub
 
+    Private Sub Init()
+        FillTab()
+        m_blnInitDone = True
+    End Sub
+
     Private Sub FillTab()
         FillInstanceCombo()
         EnsureControlsEnabledDisabled()
