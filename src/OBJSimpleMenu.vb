@@ -330,9 +330,11 @@ Public Class OBJSimpleMenu
 
     Public Overrides Function ExportToDHTML(ByVal fio As KernFileIO.KernFileIO, userid As String, ByVal strBaseParam As String) As Boolean
 
-        ' The first argument must match the div id written by ExportHTMLLayoutObjectPre. The
-        ' template is looked up by instance name, so MenuInstance must already be set.
-        Dim strDhtml = String.Format("LMSimpleMenuBuilder('{0}', LMSimpleMenuConfigTemplate['{1}'].html, LMSimpleMenuConfigTemplate['{1}'].css); ", ObjectName, MenuInstance.Name)
+        ' The instance's template comes first, with @ObjectName@ left in place, for the builder to
+        ' read. The first argument must match the div id written by ExportHTMLLayoutObjectPre.
+        Dim strDhtml = "LMSimpleMenuConfigTemplate['" & MenuInstance.Name & "'] = {html: """ & If(IsNothing(MenuConfiguration), "", BuildUnNestedHTMLTemplate(MenuConfiguration.Elements)) &
+            """, css: """ & m_cssBuilder.BuildCssTemplate(Me).Replace("\", "\\").Replace("""", "\""") & """}; "
+        strDhtml &= String.Format("LMSimpleMenuBuilder('{0}', LMSimpleMenuConfigTemplate['{1}'].html, LMSimpleMenuConfigTemplate['{1}'].css); ", ObjectName, MenuInstance.Name)
         If Not IsNothing(MenuConfiguration) Then
             ' Any type other than "horizontal" or "vertical" adds no menu script.
             Select Case GetMenuType()
