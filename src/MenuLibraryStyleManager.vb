@@ -11,7 +11,7 @@ Public Class MenuLibraryStyleManager
     ''' Templates are looked up next to the executable, so the current working directory has no
     ''' effect.
     ''' </summary>
-    Protected ReadOnly libraryLocation As String = System.IO.Path.Combine(Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath), "Lib\Materials\SimpleMenuTemplates")
+    Protected ReadOnly libraryLocation As String = System.IO.Path.Combine(Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath), "Lib", "Materials", "SimpleMenuTemplates")
     Protected menuStyles As Dictionary(Of String, MenuStyle)
     ''' <summary>
     ''' Get All styles

@@ -20,6 +20,35 @@ Friend Module Host
         Return menu
     End Function
 
+    Function NewPage(Optional scenePath As String = Nothing) As Example.Page
+        Return New Example.Page(NewKernel(scenePath).ScnPath)
+    End Function
+
+    Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    ''' <summary>
+    ''' The style library is looked up beside the running executable, which for the tests is the
+    ''' test platform's host: the built library is put there for the call, then taken away.
+    ''' </summary>
+    Sub WithStyleLibrary(action As Action)
+        Dim target = Path.Combine(Path.GetDirectoryName(Application.ExecutablePath), "Lib")
+        Dim made = Not Directory.Exists(target)
+        If made Then
+            For Each source In Directory.EnumerateFiles(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Lib"), "*.json", SearchOption.AllDirectories)
+                Dim copy = target & source.Substring(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Lib").Length)
+                Directory.CreateDirectory(Path.GetDirectoryName(copy))
+                File.Copy(source, copy)
+            Next
+        End If
+        Try
+            action()
+        Finally
+            If made Then Directory.Delete(target, True)
+        End Try
+    End Sub
+
     Function Preview(menu As OBJSimpleMenu) As String
         Return File.ReadAllText(menu.PreviewPath)
     End Function

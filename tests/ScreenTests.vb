@@ -1,13 +1,7 @@
-Imports System.Windows.Forms
-
 ''' <summary>
 ''' Every screen opens on a menu with the layout, captions and strings its resources give.
 ''' </summary>
 Public Class ScreenTests
-
-    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
-        Return CType(parent.Controls.Find(name, True).Single(), T)
-    End Function
 
     <Fact>
     Public Sub EachScreenOpensWithItsResources()
