@@ -67,11 +67,9 @@ Partial Public Class MenuInstanceManager
 
         For Each simpleMenu As OBJSimpleMenu In Me.cacheInstances(name)
             styleApplier.ApplyDefault(simpleMenu)
-            Me.menuConfigurationManager.UpdateConfiguration(name, simpleMenu.MenuConfiguration)
-        Next
-        For Each simpleMenu As OBJSimpleMenu In Me.cacheInstances(name)
             simpleMenu.ReGenerate()
         Next
+        If Me.cacheInstances(name).Any() Then Me.menuConfigurationManager.UpdateConfiguration(name, Me.cacheInstances(name).Last().MenuConfiguration)
     End Sub
 
     Protected Sub Register(element As OBJSimpleMenu)

@@ -26,12 +26,6 @@ Namespace LMHypKernelWrp10
             {"Black", New Double() {0, 0, 0, 1}},
             {"Transparent", New Double() {255, 255, 255, 0}}}
 
-        Public Shared ReadOnly Property PaletteNames As List(Of String)
-            Get
-                Return Palette.Keys.ToList()
-            End Get
-        End Property
-
         Public Event PropertyChanged(objectName As String)
         Public Event SizeChanged(objectName As String)
 

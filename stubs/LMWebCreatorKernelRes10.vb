@@ -29,7 +29,7 @@ Namespace LMWebCreatorKernelRes10
         Public Property NoPalette As Boolean
 
         Public Sub New()
-            m_combo.Items.AddRange(CLMKernel.PaletteNames.ToArray())
+            m_combo.Items.AddRange(CLMKernel.Palette.Keys.ToArray())
             Controls.Add(m_label)
             Controls.Add(m_combo)
             Height = m_combo.Height + 2
