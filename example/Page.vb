@@ -99,6 +99,8 @@ Public Class Page
             objwrp.PaddingBottom = CInt(p(9))
             objwrp.ManagedObject.LoadObjectData(fio)
             objwrp.ManagedObject.ReGenerate()
+            objwrp.ManagedObject.SizeChange(objwrp.X, objwrp.Y, objwrp.Width, objwrp.Height)
+            objwrp.ManagedObject.ReGenerate()
             line = fio.ReadString()
         End While
         fio.Close()

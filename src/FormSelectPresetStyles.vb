@@ -80,7 +80,10 @@ Public Class FormSelectPresetStyles
 
         ' Each preview starts from the snapshot, so choosing style A then B gives B alone, not B
         ' layered on A.
+        ' Links are left out of JSON, so the items get back the ones they had.
+        Dim replaced As MenuConfiguration = m_simplemenu.MenuConfiguration
         m_simplemenu.MenuConfiguration = JsonConvert.DeserializeObject(Of MenuConfiguration)(m_tmpcontent)
+        m_simplemenu.InstanceManager.GetMenuConfigurationManager().RecursiveBranchCopy(m_simplemenu.MenuConfiguration.Elements, replaced.Elements)
 
         presetStyleApplier.ApplyStyle(m_simplemenu, currentSelectedStyle)
 
@@ -95,7 +98,9 @@ Public Class FormSelectPresetStyles
     ''' Restores the snapshot and pushes it to all menu instances, undoing every preview shown.
     ''' </summary>
     Private Sub CancelButton_Click(sender As Object, e As EventArgs) Handles CancelButton.Click
+        Dim replaced As MenuConfiguration = m_simplemenu.MenuConfiguration
         m_simplemenu.MenuConfiguration = JsonConvert.DeserializeObject(Of MenuConfiguration)(m_tmpcontent)
+        m_simplemenu.InstanceManager.GetMenuConfigurationManager().RecursiveBranchCopy(m_simplemenu.MenuConfiguration.Elements, replaced.Elements)
         m_tmpcontent = ""
         m_simplemenu.HasChanged(True)
         Me.Close()

@@ -421,12 +421,12 @@ Public Class ItemStyleConfigurationUserControl
 
     ''' <summary>
     ''' Opens a font dialog, with colour, on the level's font and stores the chosen face, size,
-    ''' weight and colour. The height is kept in pixels, negative as the host keeps it.
+    ''' weight, italic and colour. The height is kept in pixels, negative as the host keeps it.
     ''' </summary>
     Private Sub EditFont(ByVal name As String)
 
         Dim logFont As LMHypKernelWrp10.CLogFont = GetValue(name)
-        Dim style As FontStyle = If(logFont.lfWeight >= 700, FontStyle.Bold, FontStyle.Regular)
+        Dim style As FontStyle = If(logFont.lfWeight >= 700, FontStyle.Bold, FontStyle.Regular) Or If(logFont.lfItalic, FontStyle.Italic, FontStyle.Regular)
 
         Using dialog As New FontDialog()
             dialog.ShowColor = True

@@ -125,8 +125,10 @@ Public Class MenuCSSBuilder
 			colorHelper.GetBackgroundColor(menuConfiguration(prefix & "Color"), menuConfiguration(prefix & "GradientColor"), 1, menuConfiguration(prefix & "GradientType")) &
 			"margin-" & spacingSide & ": " & menuConfiguration(prefix & "Spacing") & "px;}"
 		outputString &= rule & ":last-child{margin-" & spacingSide & ": 0px;}"
+		' With no hover gradient, the normal gradient is taken away so that the hover colour shows.
 		outputString &= rule & ":hover{" & GetFontCSSString(menuConfiguration(prefix & "HoverTextFont")) &
-			colorHelper.GetBackgroundColor(menuConfiguration(prefix & "HoverColor"), menuConfiguration(prefix & "HoverGradientColor"), 1, menuConfiguration(prefix & "HoverGradientType")) & "}"
+			colorHelper.GetBackgroundColor(menuConfiguration(prefix & "HoverColor"), menuConfiguration(prefix & "HoverGradientColor"), 1, menuConfiguration(prefix & "HoverGradientType")) &
+			If(menuConfiguration(prefix & "HoverGradientType") = "none", "background-image: none;", "") & "}"
 		outputString &= rule & " a{" & GetTextPositionCSSString(menuConfiguration(prefix & "TextPosition")) & "}"
 		If Not CBool(menuConfiguration(prefix & "ShowCaret")) Then
 			outputString &= rule & " i.fa{display: none;}"

@@ -58,7 +58,7 @@ Partial Public Class MenuInstanceManager
     End Sub
 
     ''' <summary>
-    ''' Gives every element of the instance the default style, keeping its items.
+    ''' Gives every element of the instance the default style, keeping its items and its size.
     ''' </summary>
     ''' <param name="name">The instance to reset</param>
     Public Sub ResetInstance(name As String)
@@ -66,7 +66,10 @@ Partial Public Class MenuInstanceManager
         Dim styleApplier As New PresetStyleApplier
 
         For Each simpleMenu As OBJSimpleMenu In Me.cacheInstances(name)
+            Dim width As Integer = simpleMenu.MenuConfiguration.Width, height As Integer = simpleMenu.MenuConfiguration.Height
             styleApplier.ApplyDefault(simpleMenu)
+            simpleMenu.MenuConfiguration.Width = width
+            simpleMenu.MenuConfiguration.Height = height
             simpleMenu.ReGenerate()
         Next
         If Me.cacheInstances(name).Any() Then Me.menuConfigurationManager.UpdateConfiguration(name, Me.cacheInstances(name).Last().MenuConfiguration)

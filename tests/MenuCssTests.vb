@@ -40,6 +40,7 @@ Public Class MenuCssTests
         config.PrimaryBorderColor = "GlobalColor5"
         config.PrimaryTextFont = New CLogFont("Verdana", -18, 700) With {.col = Drawing.Color.Red}
         config.SecondaryHoverTextFont = New CLogFont("Georgia", -12, 400)
+        config.SecondaryHoverGradientType = "none"
         config.PrimaryTextPosition = TextPosition.POS_TOP_RIGHT
         config.SecondaryShowCaret = True
         menu.HasChanged()
@@ -52,6 +53,9 @@ Public Class MenuCssTests
         Assert.Contains(".Menu1 li.level0:hover{font-family: 'Arial'; font-size: 16px; font-weight: 400; font-style: normal; color: rgba(255, 255, 255, 1);", css)
         Assert.Contains("linear-gradient(to bottom, rgba(230, 236, 242, 1.000) 0%, rgba(31, 58, 95, 1.000) 100%)", css)
         Assert.Contains(".Menu1 li:not(.level0):hover{font-family: 'Georgia'; font-size: 12px;", css)
+        ' A hover colour with no gradient takes the place of the normal gradient.
+        Assert.Matches("\.Menu1 li:not\(\.level0\):hover\{[^}]*background-color: rgba\(60, 110, 160, 1\.000\);[^}]*background-image: none;\}", css)
+        Assert.DoesNotMatch("\.Menu1 li\.level0:hover\{[^}]*background-image: none;", css)
         Assert.Contains(".Menu1 li.level0 a{text-align: right; justify-content: flex-end; align-items: flex-start;}", css)
         Assert.Contains(".Menu1 li.level0 i.fa{display: none;}", css)
         Assert.DoesNotContain(".Menu1 li:not(.level0) i.fa{display: none;}", css)

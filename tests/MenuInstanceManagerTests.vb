@@ -67,6 +67,9 @@ Public Class MenuInstanceManagerTests
         first.MenuConfiguration.PrimaryColor = "GlobalColor4"
         first.MenuConfiguration.Elements(0).Name = "Home"
         first.HasChanged(True)
+        Dim x, y As Integer
+        Dim w = 220, h = 200
+        second.SizeChange(x, y, w, h)
 
         first.InstanceManager.ResetInstance("menu1")
         For Each menu In {first, second}
@@ -75,6 +78,8 @@ Public Class MenuInstanceManagerTests
             Assert.Equal("Home", menu.MenuConfiguration.Elements(0).Name)
             Assert.Contains("float: left", Preview(menu))
         Next
+        Assert.Contains(".Menu1.level0{width: 715px; height: 40px;}", Preview(first))
+        Assert.Contains(".Menu2.level0{width: 220px; height: 200px;}", Preview(second))
     End Sub
 
 End Class

@@ -128,14 +128,24 @@ Public Class PageTests
         Page.Menu(first).MenuConfiguration.Elements(1).Branch.LinkTo = "news.html"
         Page.Menu(first).HasChanged(True)
         Dim second = page.Insert()
+        ' A third object on the same menu as the second, saved last with its own size.
+        Dim third = page.Insert()
+        Dim x, y As Integer
+        Dim w = 400, h = 50
+        third.Width = w
+        third.Height = h
+        Page.Menu(third).SizeChange(x, y, w, h)
         page.Save()
 
         Dim again = NewPage(page.Kernel.ScnPath)
-        Assert.Equal({"Menu1", "Menu2"}, again.Objects.Select(Function(o) o.Name))
+        Assert.Equal({"Menu1", "Menu2", "Menu3"}, again.Objects.Select(Function(o) o.Name))
         Assert.Equal(5, again.Objects(0).PaddingLeft)
         Assert.Equal("side", Page.Menu(again.Objects(0)).MenuInstance.Name)
         Assert.Equal(Page.Menu(second).MenuInstance.Name, Page.Menu(again.Objects(1)).MenuInstance.Name)
         Assert.Equal("news.html", Page.Menu(again.Objects(0)).MenuConfiguration.Elements(1).Branch.LinkTo)
+        Assert.Equal(Page.Menu(second).MenuInstance.Name, Page.Menu(again.Objects(2)).MenuInstance.Name)
+        Assert.Contains(".Menu2.level0{width: 715px; height: 40px;}", Preview(Page.Menu(again.Objects(1))))
+        Assert.Contains(".Menu3.level0{width: 400px; height: 50px;}", Preview(Page.Menu(again.Objects(2))))
     End Sub
 
     <Fact>

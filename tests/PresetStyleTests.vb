@@ -14,6 +14,7 @@ Public Class PresetStyleTests
         Dim page = NewPage()
         Dim menu = Page.Menu(page.Insert())
         Dim other = Page.Menu(page.Insert())
+        menu.MenuConfiguration.Elements(0).Children(0).Branch.LinkTo = "about.html"
 
         Using form As New FormSelectPresetStyles(menu, page.Kernel)
             form.Show()
@@ -22,6 +23,7 @@ Public Class PresetStyleTests
             combo.SelectedItem = combo.Items.Cast(Of MenuStyle)().Single(Function(s) s.Name = "Nival")
             Assert.Equal("GlobalColor3", menu.MenuConfiguration.PrimaryColor)
             Assert.Contains("font-family: 'Verdana'; font-size: 13px;", Preview(menu))
+            Assert.Contains("data-branch='url=about.html", Preview(menu))
             Find(Of Button)(form, "ApplySyleButton").PerformClick()
         End Using
         Assert.Equal("GlobalColor3", menu.MenuConfiguration.PrimaryColor)
@@ -39,6 +41,8 @@ Public Class PresetStyleTests
         End Using
         Assert.Equal("GlobalColor3", menu.MenuConfiguration.PrimaryColor)
         Assert.Equal("GlobalColor3", other.MenuConfiguration.PrimaryColor)
+        Assert.Equal("about.html", menu.MenuConfiguration.Elements(0).Children(0).Branch.LinkTo)
+        Assert.Equal("about.html", other.MenuConfiguration.Elements(0).Children(0).Branch.LinkTo)
     End Sub
 
     <Fact>

@@ -15,6 +15,12 @@ Public Class ScreenTests
             Assert.True(Find(Of Button)(tab, "DeleteButton").Enabled)
         End Using
 
+        ' In the jQuery Mobile version, the name panel comes above the buttons.
+        kernel.JQueryMobileVersion = True
+        Using tab As New TabSimpleMenu(menu, menu.m_objectwrp)
+            Assert.InRange(Find(Of Button)(tab, "ConfigureStyleButton").Bottom, 0, tab.Height - Find(Of Panel)(tab, "PanelName").Height)
+        End Using
+
         Using form As New FormAdvancedMenuConfiguration(menu)
             form.Show()
             Dim level = Find(Of FlowLayoutPanel)(form, "MenuConfigFlowLayoutPanel").Controls.OfType(Of MenuLevelConfigurationUserControl)().First()
