@@ -56,6 +56,7 @@ Public Class FormAdvancedMenuStyleConfigurration
     Private Sub presetStylesButton_Click(sender As Object, e As EventArgs) Handles presetStylesButton.Click
         formSelectPresetStyles = New FormSelectPresetStyles(m_simplemenu, m_simplemenu.GetKernel())
         formSelectPresetStyles.ShowDialog()
+        formSelectPresetStyles.Dispose()
 
 
         m_init = True

@@ -72,7 +72,7 @@ Public Class MenuConfigurationManager
         If IsNothing(config) Then
             If createDefaultIfNotFound Then
                 config = MenuConfigurationFactory.CreateDefaultConfiguration(kernel)
-                cache.Add(name, config)
+                cache(name) = config
             End If
         End If
 
@@ -265,8 +265,11 @@ Public Class MenuConfigurationManager
         ' The stream is read sequentially, so config.Elements must have the same shape and order
         ' as when the file was saved.
         fs = File.OpenRead(branchpath)
-        RecursiveLoadBranches(element, config.Elements, fs, useJsonData)
-        fs.Close()
+        Try
+            RecursiveLoadBranches(element, config.Elements, fs, useJsonData)
+        Finally
+            fs.Close()
+        End Try
 
         If useJsonData Then SaveConfigurationToFile(element.MenuInstance.Name, element.MenuConfiguration)
 

@@ -260,11 +260,11 @@ Partial Public Class MenuInstanceManager
 
         ' Tries menu1 through menu999999 and picks the first name with no file on disk.
         ' Example: if menu1 and menu2 exist, the result is "menu3". Instances that exist only
-        ' in the cache are not checked.
+        ' in the cache count as taken too.
         Do While i <= 999999
             potentialFileName = IO.Path.Combine(directoryname, "menu" & i.ToString() & Me.menuConfigurationManager.FileExtension)
 
-            If Not File.Exists(potentialFileName) Then
+            If Not File.Exists(potentialFileName) AndAlso Not Me.cacheInstances.ContainsKey("menu" & i.ToString()) Then
                 potentialInstanceName = "menu" & i.ToString()
                 Exit Do
             End If

@@ -81,8 +81,8 @@ Public Class MenuStyleConfigurationUserControl
 
     Private Sub Orientation_CheckedChanged(sender As Object, e As EventArgs) Handles OrientationHorizontal.CheckedChanged, OrientationVertical.CheckedChanged
 
-        ' One switch raises this for both buttons, so it runs twice.
-        If m_init = True Or m_simpleMenu Is Nothing Then
+        ' One switch raises this for both buttons; only the newly checked one goes on.
+        If m_init = True Or m_simpleMenu Is Nothing Or Not DirectCast(sender, RadioButton).Checked Then
             Return
         End If
 

@@ -163,7 +163,7 @@ Public Class OBJSimpleMenu
         For i = 0 To elements.Count - 1
 
             elements(i).Branch = New CLMBranch()
-            elementsToCopy(i).Branch.CopyTo(elements(i).Branch)
+            If elementsToCopy(i).Branch IsNot Nothing Then elementsToCopy(i).Branch.CopyTo(elements(i).Branch)
             RecursiveBranchCopy(elements(i).Children, elementsToCopy(i).Children)
 
         Next
@@ -253,7 +253,7 @@ Public Class OBJSimpleMenu
             Dim liBranchTitle = If(element.Branch IsNot Nothing, element.Branch.Title, "")
             ulclass &= String.Format("<li data-level='{0}' class='level{0}' data-index='{1}' >" & _
                                                    "<a id='{3}' title='{5}' data-branch='{4}'>" & _
-                                              "<span>{2}</span></a></li>", level, lisdindex, element.Name & spanfa, element.ID, lisdbranch, liBranchTitle)
+                                              "<span>{2}</span></a></li>", level, lisdindex, HTMLEncode(element.Name) & spanfa, element.ID, lisdbranch, HTMLEncode(liBranchTitle))
 
         Next
         ulclass &= "</ul>"
@@ -302,12 +302,12 @@ Public Class OBJSimpleMenu
 
                 Case "vertical"
                     menuContent = BuildUnNestedHTMLTemplate(MenuConfiguration.Elements).Replace("@ObjectName@", ObjectName)
-                    menuContent &= "<!--[if lt IE 10]><style type='text/css'>." & ObjectName & " li, ." & ObjectName & " li.level0, ." & ObjectName & " li.not(level0){border-radius: 0px;}</style><![endif]-->"
+                    menuContent &= "<!--[if lt IE 10]><style type='text/css'>." & ObjectName & " li, ." & ObjectName & " li.level0, ." & ObjectName & " li:not(level0){border-radius: 0px;}</style><![endif]-->"
 
             End Select
 
         End If
-        strHTML &= menuContent.Replace("""", "\""")
+        strHTML &= menuContent
 
 
         strHTML &= "</div>"
@@ -414,7 +414,7 @@ Public Class OBJSimpleMenu
     Private Function HTMLEncode(Text As String) As String
         ' The ampersand is replaced first, so the entities added afterwards are not encoded a
         ' second time.
-        Return Text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;")
+        Return If(Text, "").Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;").Replace("""", "&quot;").Replace("'", "&#39;")
     End Function
 
     Public Overrides Sub Destroy()

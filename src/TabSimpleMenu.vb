@@ -234,6 +234,7 @@ Partial Public Class TabSimpleMenu
             m_simplemenu.MenuConfiguration = dlg.GetMenuConfiguration()
             m_simplemenu.HasChanged(True)
         End If
+        dlg.Dispose()
     End Sub
 
     Private Sub ConfigureStyleButton_Click(sender As Object, e As EventArgs) Handles ConfigureStyleButton.Click
@@ -243,6 +244,7 @@ Partial Public Class TabSimpleMenu
         If result = System.Windows.Forms.DialogResult.Yes Then
             m_simplemenu.HasChanged(True)
         End If
+        dlg.Dispose()
     End Sub
 
 End Class

@@ -75,7 +75,9 @@ Public Class PageTests
 
         Using form As New FormAdvancedMenuStyleConfigurration(menu)
             form.Show()
+            Dim steps = page.Kernel.UndoCount
             Find(Of RadioButton)(form, "OrientationVertical").Checked = True
+            Assert.Equal(steps + 1, page.Kernel.UndoCount)
             CType(form.Controls.Find("SpacingNumericUpDown", True)(0), NumericUpDown).Value = 7
             Assert.Contains("margin-bottom: 7px;", Preview(menu))
             Assert.DoesNotContain("margin-bottom: 7px;", Preview(other))
@@ -146,6 +148,10 @@ Public Class PageTests
         Assert.Equal(Page.Menu(second).MenuInstance.Name, Page.Menu(again.Objects(2)).MenuInstance.Name)
         Assert.Contains(".Menu2.level0{width: 715px; height: 40px;}", Preview(Page.Menu(again.Objects(1))))
         Assert.Contains(".Menu3.level0{width: 400px; height: 50px;}", Preview(Page.Menu(again.Objects(2))))
+
+        ' A menu file left empty opens as the default menu.
+        File.WriteAllText(Path.Combine(page.Kernel.ScnPath, "Menu", "side.json"), "")
+        Assert.Contains("<span>Element 1", Preview(Page.Menu(NewPage(page.Kernel.ScnPath).Objects(0))))
     End Sub
 
     <Fact>
@@ -154,6 +160,8 @@ Public Class PageTests
         Dim objwrp = page.Insert()
         objwrp.PaddingTop = 4
         Page.Menu(objwrp).MenuConfiguration.Elements(0).Branch.LinkTo = "a b.html"
+        Page.Menu(objwrp).MenuConfiguration.Elements(1).Name = "Q&A <new>"
+        Page.Menu(objwrp).MenuConfiguration.Elements(1).Branch.Title = "It's"
         Page.Menu(objwrp).HasChanged()
         Dim html = File.ReadAllText(page.Export())
 
@@ -165,6 +173,7 @@ Public Class PageTests
         Assert.InRange(template, 0, builder)
         Assert.Contains("css: "".@ObjectName@{list-style: none;", html)
         Assert.Contains("data-branch='url=a%20b.html&target=&delay=0'", html)
+        Assert.Contains("title='It&#39;s' data-branch=''><span>Q&amp;A &lt;new&gt;<i ", html)
         Assert.Contains("LMSimpleMenuCool('Menu1', {orientation: 'horizontal', animation: 'fade', autodocked: false});", html)
     End Sub
 

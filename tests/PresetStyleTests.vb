@@ -43,6 +43,10 @@ Public Class PresetStyleTests
         Assert.Equal("GlobalColor3", other.MenuConfiguration.PrimaryColor)
         Assert.Equal("about.html", menu.MenuConfiguration.Elements(0).Children(0).Branch.LinkTo)
         Assert.Equal("about.html", other.MenuConfiguration.Elements(0).Children(0).Branch.LinkTo)
+
+        ' A style file may leave a value unset, which clears it.
+        Call New PresetStyleApplier().ApplyStyle(menu, New MenuStyle("Unset", "{""PrimaryHoverTextFont"": null}"))
+        Assert.Null(menu.MenuConfiguration.PrimaryHoverTextFont)
     End Sub
 
     <Fact>

@@ -94,7 +94,7 @@ Public Class MenuConfiguration
             Dim field As Reflection.FieldInfo = Me.GetType().GetField(fieldName)
 
             ' For Newtonsoft and DLGFile deserialisation
-            If value.GetType <> field.FieldType Then
+            If value IsNot Nothing AndAlso value.GetType <> field.FieldType Then
                 ' Newtonsoft reads untyped numbers as Long and objects as JObject. The round trip
                 ' converts them to the field type, for example the Long 715 becomes the Integer
                 ' 715 for Width.
@@ -126,7 +126,7 @@ Public Class MenuConfiguration
             Dim field As Reflection.FieldInfo = Me.GetType().GetField(entry.Key)
             ' Converting first makes both sides serialise with the field type's own shape, so a
             ' font read back as a JSON object is compared like a typed CLogFont.
-            If styleValue.GetType <> field.FieldType Then
+            If styleValue IsNot Nothing AndAlso styleValue.GetType <> field.FieldType Then
                 Dim json As String = JsonConvert.SerializeObject(styleValue)
                 styleValue = JsonConvert.DeserializeObject(json, field.FieldType)
             End If
@@ -190,7 +190,7 @@ Public Class MenuConfiguration
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        Return MyBase.GetHashCode()
+        Return (Type & AnimationType).GetHashCode()
     End Function
 End Class
 End Namespace
