@@ -109,7 +109,6 @@ Public Class ItemStyleConfigurationUserControl
         Else
             selectedValue = Config.SecondaryBorderType
         End If
-        borderTypes = New ArrayList
         borderTypes = MenuRessourceManager.GetBorderTypes
         Me.BorderStyleCombo.Items.Clear()
         For Each borderType In borderTypes
@@ -173,13 +172,13 @@ Public Class ItemStyleConfigurationUserControl
 
     Private Sub EnsureSpacingValues()
 
-        Me.SpacingNumericUpDown.Value = Convert.ToInt32(Convert.ToInt32(GetValue("Spacing")))
+        Me.SpacingNumericUpDown.Value = Convert.ToInt32(GetValue("Spacing"))
 
     End Sub
 
     Private Sub EnsureBorderThicknessValues()
 
-        Me.BorderThicknessNumericUpDown.Value = Convert.ToInt32(Convert.ToInt32(GetValue("BorderThickness")))
+        Me.BorderThicknessNumericUpDown.Value = Convert.ToInt32(GetValue("BorderThickness"))
 
     End Sub
 
@@ -188,7 +187,7 @@ Public Class ItemStyleConfigurationUserControl
 
         Dim selectedValue As String = GetValue("GradientType")
         Dim gradientType As Object
-        Dim gradientTypes As New ArrayList
+        Dim gradientTypes As ArrayList
 
         gradientTypes = MenuRessourceManager.GetGradientTypes
         Me.GradientComboBox.Items.Clear()
@@ -206,7 +205,7 @@ Public Class ItemStyleConfigurationUserControl
 
         Dim selectedValue As Object = GetValue("HoverGradientType")
         Dim gradientType As Object
-        Dim gradientTypes As New ArrayList
+        Dim gradientTypes As ArrayList
 
         gradientTypes = MenuRessourceManager.GetGradientTypes
         Me.HoverGradientComboBox.Items.Clear()

@@ -11,7 +11,6 @@ Public Module MenuConfigurationFactory
         ' Called before any element is added, on the still-empty configuration.
         result.FixMissingValues()
 
-        Dim element As New Model.MenuElement()
         result.Elements.Add(New Model.MenuElement("Element 1", GetDefaultBranch(kernel)))
         result.Elements.Add(New Model.MenuElement("Element 2", GetDefaultBranch(kernel)))
         result.Elements.Add(New Model.MenuElement("Element 3", GetDefaultBranch(kernel)))
@@ -30,7 +29,7 @@ Public Module MenuConfigurationFactory
     Private Function GetDefaultBranch(ByRef kernel As CLMKernel) As CLMBranch
         ' Each element gets its own branch bound to the kernel, never a shared one.
         Dim result As New CLMBranch
-        CType(result, CLMBranch).SetKernel(kernel)
+        result.SetKernel(kernel)
         result.SetForceRoot(True)
         Return result
     End Function

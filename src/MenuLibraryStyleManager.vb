@@ -36,7 +36,7 @@ Public Class MenuLibraryStyleManager
             Return
         End If
 
-        Dim filenames = Directory.EnumerateFiles(libraryLocation, "*.json").Select(Function(filename) filename)
+        Dim filenames = Directory.EnumerateFiles(libraryLocation, "*.json")
         Dim filecontent As String = Nothing, oMenuStyle As MenuStyle = Nothing
         For Each filename As String In filenames
             ' A read error, or a MenuStyle constructor failure, propagates out of the class

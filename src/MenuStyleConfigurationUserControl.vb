@@ -62,7 +62,6 @@ Public Class MenuStyleConfigurationUserControl
 
         animtiontype = m_simpleMenu.MenuConfiguration.AnimationType
 
-        dessins = New ArrayList
         dessins = MenuRessourceManager.GetAnimationTypes()
 
         ' Take back the existing item first

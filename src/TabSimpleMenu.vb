@@ -7,7 +7,6 @@ Partial Public Class TabSimpleMenu
     Public lang As String
     Public slang As String
     Private m_blnInitDone As Boolean = False
-    Dim ResMan As New System.Resources.ResourceManager("LMSimpleMenu.strings", Me.GetType().Assembly)
     Private m_ResMan As New System.Resources.ResourceManager("LMSimpleMenu.strings", Me.GetType().Assembly)
 
     Sub New(ByVal objmanage As OBJSimpleMenu, ByVal obj As LMHypKernelWrp10.CLMObject)
