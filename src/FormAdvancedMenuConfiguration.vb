@@ -17,8 +17,8 @@ Public Class FormAdvancedMenuConfiguration
     Public Sub New(ByRef simplemenu As OBJSimpleMenu)
         ' A JSON round trip gives a separate copy, so edits do not touch the live menu until the
         ' caller takes them.
-        Dim serialzedMenuConfiguration = JsonConvert.SerializeObject(simplemenu.MenuConfiguration)
-        menuConfiguration = JsonConvert.DeserializeObject(Of MenuConfiguration)(serialzedMenuConfiguration)
+        Dim serializedMenuConfiguration = JsonConvert.SerializeObject(simplemenu.MenuConfiguration)
+        menuConfiguration = JsonConvert.DeserializeObject(Of MenuConfiguration)(serializedMenuConfiguration)
         RecursiveBranchCopy(menuConfiguration.Elements, simplemenu.MenuConfiguration.Elements)
         kernel = simplemenu.GetKernel()
         objectName = simplemenu.ObjectName
@@ -75,7 +75,7 @@ Public Class FormAdvancedMenuConfiguration
         Dim newMenuLevelConfigurationsUserControl As New MenuLevelConfigurationUserControl(menuLevel, elements)
         newMenuLevelConfigurationsUserControl.Kernel = kernel
         newMenuLevelConfigurationsUserControl.ObjectName = objectName
-        AddHandler newMenuLevelConfigurationsUserControl.ElementSeleted, AddressOf OnMenuElementSelected
+        AddHandler newMenuLevelConfigurationsUserControl.ElementSelected, AddressOf OnMenuElementSelected
         AddHandler newMenuLevelConfigurationsUserControl.ElementRemoved, AddressOf OnMenuElementRemoved
         AddHandler newMenuLevelConfigurationsUserControl.ElementAdded, AddressOf OnMenuElementAdded
 

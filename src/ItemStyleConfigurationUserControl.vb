@@ -77,7 +77,7 @@ Public Class ItemStyleConfigurationUserControl
         FillHoverGradient()
         FillBorderTypes()
         FillBorderRadiusStylesTypesComboBox()
-        FillTexAlignments()
+        FillTextAlignments()
         InitColors()
         ' This reads SelectedItem of both gradient combos, so it must run after FillGradient and
         ' FillHoverGradient have selected the stored values.
@@ -146,7 +146,7 @@ Public Class ItemStyleConfigurationUserControl
 
     End Sub
 
-    Private Sub FillTexAlignments()
+    Private Sub FillTextAlignments()
 
         Me.TextAlignTextPosition.Position = CInt(GetValue("TextPosition"))
 

@@ -281,7 +281,7 @@ Partial Public Class MenuInstanceManager
     ''' </summary>
     ''' <param name="releaseConfiguration">Release configuration while disposing of an element (You may not want to release configuration in some case)</param>
     ''' <remarks></remarks>
-    Protected Sub LunchGarbageColector(Optional releaseConfiguration As Boolean = True)
+    Protected Sub LaunchGarbageCollector(Optional releaseConfiguration As Boolean = True)
         ' Keys are collected first, because removing entries while enumerating the dictionary
         ' would throw.
         Dim removedInstance As List(Of String) = (From keyValue In cacheInstances Where Not keyValue.Value.Any Select keyValue.Key).ToList()

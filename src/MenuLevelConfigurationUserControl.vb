@@ -1,7 +1,7 @@
 Imports LMSimpleMenu.Model
 
 Public Class MenuLevelConfigurationUserControl
-    Public Event ElementSeleted(senderIndex As Integer, ByRef element As MenuElement)
+    Public Event ElementSelected(senderIndex As Integer, ByRef element As MenuElement)
     Public Event ElementRemoved(senderIndex As Integer, ByRef element As MenuElement)
     Public Event ElementAdded(senderIndex As Integer, ByRef element As MenuElement)
 
@@ -10,7 +10,7 @@ Public Class MenuLevelConfigurationUserControl
     Public ReadOnly UserControlIndex As Integer ' index of the usercontrol on the form
     ''' <summary>
     ''' Set while the list is filled or an item is renamed, so that those changes to the selection
-    ''' do not raise ElementSeleted.
+    ''' do not raise ElementSelected.
     ''' </summary>
     Dim m_btnInit As Boolean = False
     Public Kernel As LMHypKernelWrp10.CLMKernel
@@ -190,7 +190,7 @@ Public Class MenuLevelConfigurationUserControl
         Dim el As MenuElement = Nothing
         ' Nothing is passed when the selection is cleared.
         If Not LevelList.SelectedIndex = -1 Then el = Elements(LevelList.SelectedIndex)
-        RaiseEvent ElementSeleted(UserControlIndex, el)
+        RaiseEvent ElementSelected(UserControlIndex, el)
         EnsureButtonsEnabledDisabled()
     End Sub
 

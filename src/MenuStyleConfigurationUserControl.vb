@@ -57,23 +57,23 @@ Public Class MenuStyleConfigurationUserControl
     End Sub
 
     Private Sub FillAnimationTypesComboBox()
-        Dim animtiontype As String
-        Dim dessins As ArrayList
+        Dim selectedValue As String
+        Dim animationTypes As ArrayList
 
-        animtiontype = m_simpleMenu.MenuConfiguration.AnimationType
+        selectedValue = m_simpleMenu.MenuConfiguration.AnimationType
 
-        dessins = MenuRessourceManager.GetAnimationTypes()
+        animationTypes = MenuRessourceManager.GetAnimationTypes()
 
         ' Take back the existing item first
         AnimationTypeComboBox.Items.Clear()
 
-        For Each dessin As Object In dessins
+        For Each animationType As Object In animationTypes
 
-            AnimationTypeComboBox.Items.Add(dessin)
+            AnimationTypeComboBox.Items.Add(animationType)
 
             ' With no matching type, nothing is selected.
-            If animtiontype = dessin.Value Then
-                AnimationTypeComboBox.SelectedItem = dessin
+            If selectedValue = animationType.Value Then
+                AnimationTypeComboBox.SelectedItem = animationType
             End If
         Next
     End Sub

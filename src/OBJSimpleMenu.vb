@@ -44,13 +44,13 @@ Public Class OBJSimpleMenu
     ''' </summary>
     Public Sub InitializeContent()
 
-        Dim avalaibleinstance =
+        Dim availableInstances =
             InstanceManager.GetAvailableInstance(True)
 
         ' Reuses the first free instance, and only creates a new name when there is none.
-        If avalaibleinstance.Any() Then
+        If availableInstances.Any() Then
 
-            MenuInstance = New Model.MenuInstance(avalaibleinstance.First)
+            MenuInstance = New Model.MenuInstance(availableInstances.First)
         Else
             Dim validname = InstanceManager.FindValidInstanceName()
             MenuInstance = New Model.MenuInstance(validname)
