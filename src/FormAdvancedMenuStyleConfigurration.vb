@@ -2,7 +2,6 @@ Imports LMHypKernelWrp10
 Imports Newtonsoft.Json
 
 Public Class FormAdvancedMenuStyleConfigurration
-#Region "New Code"
 
     Dim m_init As Boolean = False
     Dim formSelectPresetStyles As FormSelectPresetStyles
@@ -79,5 +78,4 @@ Public Class FormAdvancedMenuStyleConfigurration
         m_simplemenu.HasChanged(updateAllInstances)
     End Sub
 
-#End Region
 End Class
